@@ -45,6 +45,9 @@ Public NotInheritable Class Parser
         ' "sin(" is fenced first, and its bracket is fenced again by the later "(" pass, giving
         ' "|sin|(||". This rejoins it to "|sin(|".
         expression = expression.Replace("|(||", "(|")
+        ' "asin(", "acos(" and "atan(" hold "sin(", "cos(" and "tan(", which are fenced first and
+        ' leave "a|sin(|". This rejoins them to "|asin(|".
+        expression = expression.Replace("a|sin(", "|asin(").Replace("a|cos(", "|acos(").Replace("a|tan(", "|atan(")
         For Each str As String In expression.Split("|"c)
             result.Add(New Token(str))
         Next

@@ -55,6 +55,11 @@ Public Class ParserTests
     <InlineData(Mode.Radian, "sin(pi/6)", 0.5)>
     <InlineData(Mode.Radian, "cos(pi/3)", 0.5)>
     <InlineData(Mode.Radian, "tan(pi/4)", 1)>
+    <InlineData(Mode.Degree, "asin(0.5)", 30)>
+    <InlineData(Mode.Degree, "acos(0.5)", 60)>
+    <InlineData(Mode.Degree, "atan(1)", 45)>
+    <InlineData(Mode.Radian, "asin(1)", Math.PI / 2)>
+    <InlineData(Mode.Radian, "2atan(1)", Math.PI / 2)>
     Public Sub TrigonometryFollowsTheMode(mode As Mode, formula As String, expected As Double)
         Assert.Equal(expected, New Parser(mode).Evaluate(formula), 9)
     End Sub
