@@ -138,7 +138,7 @@ Public Class [Function]
     Public Function Integral(ByVal a As Double, ByVal b As Double, ByVal deltax As Double) As Double
         Dim result As Double = 0
         Dim temp As Double
-        For x As Double = a To b Step deltax
+        For x As Double = a To b - deltax / 2 Step deltax
             ' Midpoint rule: each strip from x to x + deltax is sampled at its centre.
             temp = Me.FunctionValue(0.5 * (x + deltax + x))
             ' Samples where the term is undefined are skipped and add nothing.
@@ -151,7 +151,7 @@ Public Class [Function]
     Public Function RotationBody(ByVal a As Double, ByVal b As Double, ByVal deltax As Double) As Double
         Dim result As Double = 0
         Dim temp As Double
-        For x As Double = a To b Step deltax
+        For x As Double = a To b - deltax / 2 Step deltax
             temp = Me.FunctionValue(0.5 * (x + deltax + x))
             If Double.IsNaN(temp) = False Then
                 result += (temp ^ 2) * deltax

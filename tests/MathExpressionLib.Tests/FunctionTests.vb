@@ -48,4 +48,21 @@ Public Class FunctionTests
     Public Sub IntersectionNearAGuess()
         Assert.Equal(2, Term("x^2").IntersectsWith(Term("x+2"), 3, 20), 6)
     End Sub
+
+    <Fact>
+    Public Sub IntegralByTheMidpointRuleEndsAtB()
+        Assert.Equal(0.5, Term("x").Integral(0, 1, 0.1), 9)
+        Assert.Equal(1, Term("1+0*x").Integral(0, 1, 0.5), 9)
+        Assert.Equal(2 / 3, Term("sqrt(x)").Integral(-1, 1, 0.001), 4)
+    End Sub
+
+    <Fact>
+    Public Sub VolumeOfTheSolidOfRevolution()
+        Assert.Equal(Math.PI / 3, Term("x").RotationBody(0, 1, 0.1), 0.005)
+    End Sub
+
+    <Fact>
+    Public Sub MeanValueOnAnInterval()
+        Assert.Equal(3, Term("x^2").ValueAverage(0, 3, 0.001), 5)
+    End Sub
 End Class
