@@ -168,10 +168,10 @@ Public Class [Function]
     Public Function Symmetry(ByVal iterations As Integer) As Symmetry
         ' Exceptions from the built term are swallowed so that the next test still runs.
         Try
-            Dim symX As New [Function](Me.FunctionTerm + "-" + Text.RegularExpressions.Regex.Replace(Me.FunctionTerm, Me.Variable, "-" + Me.Variable).Replace("--", ""), Me.Variable, Mode.Radian)
+            Dim symX As New [Function](Me.FunctionTerm + "-(" + Text.RegularExpressions.Regex.Replace(Me.FunctionTerm, Me.Variable, "-" + Me.Variable) + ")", Me.Variable, Mode.Radian)
 
-            ' Zero returns the start value unchanged only when no Newton step moved it.
-            If symX.Zero(2.0342, 12) = 2.0342 Then
+            ' f(x) - f(-x) is zero at the probe point for an even term.
+            If symX.FunctionValue(2.0342) = 0 Then
                 Return MathExpressionLib.Symmetry.Axis
             End If
         Catch ex As Exception
@@ -179,10 +179,10 @@ Public Class [Function]
         End Try
 
         Try
-            Dim symOrigin As New [Function](Me.FunctionTerm + "+" + Text.RegularExpressions.Regex.Replace(Me.FunctionTerm, Me.Variable, "-" + Me.Variable).Replace("--", ""), Me.Variable, Mode.Radian)
+            Dim symOrigin As New [Function](Me.FunctionTerm + "+(" + Text.RegularExpressions.Regex.Replace(Me.FunctionTerm, Me.Variable, "-" + Me.Variable) + ")", Me.Variable, Mode.Radian)
 
 
-            If symOrigin.Zero(2.0342, 12) = 2.0342 Then
+            If symOrigin.FunctionValue(2.0342) = 0 Then
                 Return MathExpressionLib.Symmetry.Origin
             End If
         Catch ex As Exception

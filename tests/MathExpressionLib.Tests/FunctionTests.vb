@@ -65,4 +65,16 @@ Public Class FunctionTests
     Public Sub MeanValueOnAnInterval()
         Assert.Equal(3, Term("x^2").ValueAverage(0, 3, 0.001), 5)
     End Sub
+
+    <Theory>
+    <InlineData("x^2", Symmetry.Axis)>
+    <InlineData("x^4-x^2", Symmetry.Axis)>
+    <InlineData("cos(x)", Symmetry.Axis)>
+    <InlineData("x^3", Symmetry.Origin)>
+    <InlineData("x^3-x", Symmetry.Origin)>
+    <InlineData("sin(x)", Symmetry.Origin)>
+    <InlineData("x^2+x", Symmetry.None)>
+    Public Sub SymmetryToTheAxisOrTheOrigin(text As String, expected As Symmetry)
+        Assert.Equal(expected, Term(text).Symmetry(12))
+    End Sub
 End Class
