@@ -163,9 +163,10 @@ Public Class RationalFunction
         ' The zero is searched in the shared denominator, which belongs to the last function
         ' built, not necessarily to this instance.
         Dim denominatorDigit As Double = RationalFunction.DenominatorFunction.Zero(guess, iterations)
-        ' The numerator is evaluated at guess. If that value rounds to zero, no asymptote is
-        ' reported and Nothing is returned. Math.Round requires accurancy between 0 and 15.
-        If System.Math.Round(RationalFunction.NumeratorFunction.FunctionValue(guess), accurancy) <> 0 Then
+        ' The numerator is evaluated at the zero of the denominator. If that value rounds to zero,
+        ' no asymptote is reported and Nothing is returned. Math.Round requires accurancy between 0
+        ' and 15.
+        If System.Math.Round(RationalFunction.NumeratorFunction.FunctionValue(denominatorDigit), accurancy) <> 0 Then
             denominatorDigit = System.Math.Round(denominatorDigit, accurancy)
 
             Dim left As ApproximationBehavior

@@ -19,4 +19,20 @@ Public Class RationalFunctionTests
         Assert.False(RationalFunction.TryParse("(x+1)*2", "x", Mode.Radian, parsed))
         Assert.Null(RationalFunction.Parse("(1/x)", "x", Mode.Radian))
     End Sub
+
+    <Fact>
+    Public Sub VerticalAsymptoteNearAGuess()
+        Dim asymptote = RationalFunction.Parse("(x+1)/(x-2)", "x", Mode.Radian).VerticalAsymptote(1, 20, 3)
+        Assert.Equal(2, asymptote.Digit)
+        Assert.Equal(ApproximationBehavior.TowardsMinusInfinty, asymptote.ApproximationBehaviorFromLeft)
+        Assert.Equal(ApproximationBehavior.TowardsPlusInfinty, asymptote.ApproximationBehaviorFromRight)
+        Assert.Equal("VerticalAsymptote at x=2" & Environment.NewLine & "x->2 ; x<2 ; f(x)->TowardsMinusInfinty" & _
+                     Environment.NewLine & "x->2 ; x>2 ; f(x)->TowardsPlusInfinty", asymptote.ToString)
+        Assert.Equal(1, New RationalFunction("x", "x-1", "x", Mode.Radian).VerticalAsymptote(0, 20, 3).Digit)
+    End Sub
+
+    <Fact>
+    Public Sub AZeroOfTheNumeratorAtThePoleIsNoAsymptote()
+        Assert.Null(New RationalFunction("x-1", "x-1", "x", Mode.Radian).VerticalAsymptote(0.5, 20, 3))
+    End Sub
 End Class
