@@ -21,30 +21,15 @@ Public Class ParserTests
     <InlineData("8-3-2", 3)>
     <InlineData("16/4/2", 2)>
     <InlineData("2*3^2-4/2", 16)>
-    Public Sub OperatorsFollowPrecedenceAndAssociativity(formula As String, expected As Double)
-        Assert.Equal(expected, radian.Evaluate(formula))
-    End Sub
-
-    <Theory>
     <InlineData("-3+2", -1)>
     <InlineData("2*-3", -6)>
     <InlineData("(-3+1)*2", -4)>
-    Public Sub MinusAtTheStartOrAfterAnOperatorOrBracketIsASign(formula As String, expected As Double)
-        Assert.Equal(expected, radian.Evaluate(formula))
-    End Sub
-
-    <Theory>
     <InlineData("2E-3", 0.002)>
     <InlineData("2E3+1", 2001)>
-    Public Sub ReadsENotation(formula As String, expected As Double)
-        Assert.Equal(expected, radian.Evaluate(formula), 12)
-    End Sub
-
-    <Theory>
     <InlineData("2(3+1)", 8)>
     <InlineData("(1+1)(2+1)", 6)>
     <InlineData("3sqrt(4)", 6)>
-    Public Sub MultipliesImplicitly(formula As String, expected As Double)
+    Public Sub FollowsPrecedenceAssociativitySignsENotationAndImplicitMultiplication(formula As String, expected As Double)
         Assert.Equal(expected, radian.Evaluate(formula))
     End Sub
 
