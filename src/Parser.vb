@@ -32,9 +32,9 @@ Public NotInheritable Class Parser
     ''' <remarks>Leerzeichen werden übersprungen. Leeres Zeichen: "|"</remarks>
     Private Function NewSplit(ByVal expression As String, ByVal splitter() As String) As List(Of Token)
         Dim result As New List(Of Token)
-        ' Lowercase e and pi become number text before splitting. Uppercase E stays as the
-        ' exponent marker.
-        expression = expression.Replace("e", Math.E.ToString).Replace("pi", Math.PI.ToString)
+        ' Lowercase e and pi become fenced number text before splitting, so "2e" gives 2 and e.
+        ' Uppercase E stays as the exponent marker.
+        expression = expression.Replace("e", "|" & Math.E.ToString & "|").Replace("pi", "|" & Math.PI.ToString & "|")
 
         For Each word As String In splitter
             ' Each known token is fenced with "|" so the later Split separates it. Numbers stay as
@@ -43,8 +43,9 @@ Public NotInheritable Class Parser
 
         Next
         ' "sin(" is fenced first, and its bracket is fenced again by the later "(" pass, giving
-        ' "|sin|(||". This rejoins it to "|sin(|".
-        expression = expression.Replace("|(||", "(|")
+        ' "|sin|(||". This rejoins it to "|sin(|". Only a letter before the bracket marks a
+        ' function, so "2(-3)" keeps its "(" apart.
+        expression = System.Text.RegularExpressions.Regex.Replace(expression, "([a-z])\|\(\|\|", "$1(|")
         ' "asin(", "acos(" and "atan(" hold "sin(", "cos(" and "tan(", which are fenced first and
         ' leave "a|sin(|". This rejoins them to "|asin(|".
         expression = expression.Replace("a|sin(", "|asin(").Replace("a|cos(", "|acos(").Replace("a|tan(", "|atan(")
@@ -62,10 +63,13 @@ Public NotInheritable Class Parser
     ''' <param name="tokens">Tokenliste, in der negative Zahlen korrigiert werden sollen</param>
     ''' <returns>Token-Liste</returns>
     Private Function CorrectNegotiation(ByVal tokens As List(Of Token)) As List(Of Token)
-        ' A leading minus is folded into the first number: "-3+2" becomes -3, +, 2.
+        ' A leading minus is folded into the first number: "-3+2" becomes -3, +, 2. Before a
+        ' bracket or function it is read as 0 minus: "-(2+3)" becomes 0, -, (2+3).
         If tokens(0).Content = "-" AndAlso tokens(1).Type = TokenType.Number Then
             tokens(1).Content = "-" + tokens(1).Content
             tokens.RemoveAt(0)
+        ElseIf tokens(0).Content = "-" Then
+            tokens.Insert(0, New Token("0"))
         End If
         ' The upper bound is fixed when the loop starts, while RemoveAt shortens the list. The
         ' inner check stops the loop once i runs past the end.
@@ -79,10 +83,13 @@ Public NotInheritable Class Parser
                 End If
 
 
-                ' "(" is in neither Operators nor Functions, so "(-3" needs its own case.
+                ' "(" is in neither Operators nor Functions, so "(-3" needs its own case. Like a
+                ' leading minus, "(-sin(" becomes (, 0, -, sin(.
                 If tokens(i - 1).Content = "(" AndAlso tokens(i).Content = "-" AndAlso tokens(i + 1).Type = TokenType.Number Then
                     tokens(i + 1).Content = "-" & tokens(i + 1).Content
                     tokens.RemoveAt(i)
+                ElseIf tokens(i - 1).Content = "(" AndAlso tokens(i).Content = "-" Then
+                    tokens.Insert(i, New Token("0"))
                 End If
             Else : Exit For
             End If
@@ -91,10 +98,11 @@ Public NotInheritable Class Parser
         Return tokens
     End Function
     Private Function WriteInFull(ByVal list As List(Of Token)) As List(Of Token)
-        For i As Integer = 0 To list.Count - 2
-            ' Implicit multiplication: "2sin(" becomes 2*sin(, "2(" becomes 2*(, and ")(" becomes
-            ' )*(.
-            If list(i).Type = TokenType.Number AndAlso (list(i + 1).Type = TokenType.Function OrElse list(i + 1).Content = "(") Then
+        ' Runs backwards, so an insertion only shifts pairs that were already checked.
+        For i As Integer = list.Count - 2 To 0 Step -1
+            ' Implicit multiplication: "2sin(" becomes 2*sin(, "2(" becomes 2*(, ")(" becomes )*(,
+            ' and "2e" (two numbers) becomes 2*e.
+            If list(i).Type = TokenType.Number AndAlso (list(i + 1).Type = TokenType.Function OrElse list(i + 1).Content = "(" OrElse list(i + 1).Type = TokenType.Number) Then
                 list.Insert(i + 1, New Token("*"))
 
             ElseIf list(i).Content = ")" AndAlso list(i + 1).Content = "(" Then
@@ -119,14 +127,16 @@ Public NotInheritable Class Parser
                     list(i - 1).Content &= list(i).Content & list(i + 1).Content & list(i + 2).Content
                     list.RemoveRange(i, 3)
                     ' Each merge shifts the indices, so the scan restarts from the beginning.
-                    Exit For
+                    Continue Do
 
                 ElseIf list(i).Content = "E" AndAlso list(i - 1).Type = TokenType.Number AndAlso list(i + 1).Type = TokenType.Number Then
                     list(i - 1).Content &= list(i).Content & list(i + 1).Content
                     list.RemoveRange(i, 2)
-                    Exit For
+                    Continue Do
                 End If
             Next
+            ' A scan without a merge leaves an E that belongs to no number, and stops.
+            Exit Do
         Loop
         Return list
 

@@ -16,6 +16,11 @@ Public Class ParserTests
         Assert.Throws(Of ArgumentException)(Function() radian.Evaluate(""))
     End Sub
 
+    <Fact>
+    Public Sub AnEThatBelongsToNoNumberEndsInAnError()
+        Assert.ThrowsAny(Of Exception)(Function() radian.Evaluate("2E"))
+    End Sub
+
     <Theory>
     <InlineData("2^3^2", 512)>
     <InlineData("8-3-2", 3)>
@@ -24,9 +29,14 @@ Public Class ParserTests
     <InlineData("-3+2", -1)>
     <InlineData("2*-3", -6)>
     <InlineData("(-3+1)*2", -4)>
+    <InlineData("-(2+3)", -5)>
+    <InlineData("2*(-sqrt(4))", -4)>
     <InlineData("2E-3", 0.002)>
     <InlineData("2E3+1", 2001)>
     <InlineData("2(3+1)", 8)>
+    <InlineData("2(-3)", -6)>
+    <InlineData("2e", 2 * Math.E)>
+    <InlineData("2pi", 2 * Math.PI)>
     <InlineData("(1+1)(2+1)", 6)>
     <InlineData("3sqrt(4)", 6)>
     Public Sub FollowsPrecedenceAssociativitySignsENotationAndImplicitMultiplication(formula As String, expected As Double)
