@@ -18,9 +18,10 @@ Public Class [Function]
 
     End Sub
     Public Function FunctionValue(ByVal x As Double) As Double
-        ' Every occurrence of the variable text is replaced by the number's text and the whole
-        ' term is parsed again, so each sample costs one full parse.
-        Return pr.Evaluate(Me.FunctionTerm.Replace(Variable, x.ToString))
+        ' Every occurrence of the variable text is replaced by the number's text, fenced with the
+        ' parser's empty character "|" so "2x" stays 2 times x, and the whole term is parsed
+        ' again, so each sample costs one full parse.
+        Return pr.Evaluate(Me.FunctionTerm.Replace(Variable, "|" & x.ToString & "|"))
     End Function
     Public Function FirstDerivationValue(ByVal x As Double) As Double
         Dim deltax As Double = 10 ^ -7

@@ -6,6 +6,7 @@ Public Class FunctionTests
     <Fact>
     Public Sub FunctionValueSubstitutesTheVariable()
         Assert.Equal(4, Term("x^2").FunctionValue(-2))
+        Assert.Equal(6, Term("2x").FunctionValue(3))
     End Sub
 
     <Fact>
@@ -73,6 +74,7 @@ Public Class FunctionTests
     <InlineData("x^3", Symmetry.Origin)>
     <InlineData("x^3-x", Symmetry.Origin)>
     <InlineData("sin(x)", Symmetry.Origin)>
+    <InlineData("-sin(x)", Symmetry.Origin)>
     <InlineData("x^2+x", Symmetry.None)>
     Public Sub SymmetryToTheAxisOrTheOrigin(text As String, expected As Symmetry)
         Assert.Equal(expected, Term(text).Symmetry(12))
