@@ -46,11 +46,11 @@ Public Class RationalFunction
     ''' <summary>
     ''' The Function of the Numerator
     ''' </summary>
-    Public Shared Property NumeratorFunction As [Function]
+    Public Property NumeratorFunction As [Function]
     ''' <summary>
     ''' The Function of the Denominator
     ''' </summary>
-    Public Shared Property DenominatorFunction As [Function]
+    Public Property DenominatorFunction As [Function]
     ''' <summary>
     ''' Returns or sets the Mode RadianDegree
     ''' </summary>
@@ -62,18 +62,19 @@ Public Class RationalFunction
     ''' <remarks></remarks>
     Public Shared Shadows Property Variable As String
     Public Sub New()
-        ' This constructor leaves the shared numerator and denominator functions untouched, so
-        ' they keep whatever the last parse or constructor set.
+        ' The term 1 is read as 1/1.
         MyBase.New("1", "x", MathExpressionLib.Mode.Radian)
+        NumeratorFunction = New [Function]("1", "x", MathExpressionLib.Mode.Radian)
+        DenominatorFunction = New [Function]("1", "x", MathExpressionLib.Mode.Radian)
     End Sub
     Public Sub New(ByVal numeratorterm As String, ByVal denominatorterm As String, ByVal var As String, ByVal mode As Mode)
         ' Both parts are bracketed so the division stays the outermost operation. "x+1" and "x-2"
         ' become "(x+1)/(x-2)", not "x+1/x-2".
         MyBase.New("(" & numeratorterm & ")/(" & denominatorterm & ")", var, mode)
-        ' These properties are Shared. Every new RationalFunction, Parse or TryParse call replaces
-        ' the numerator, denominator, variable and mode seen by all existing instances.
-        RationalFunction.NumeratorFunction = New [Function](numeratorterm, var, mode)
-        RationalFunction.DenominatorFunction = New [Function](denominatorterm, var, mode)
+        ' Numerator and denominator belong to this instance. Variable and mode are Shared, so every
+        ' new RationalFunction, Parse or TryParse call replaces them for all instances.
+        NumeratorFunction = New [Function](numeratorterm, var, mode)
+        DenominatorFunction = New [Function](denominatorterm, var, mode)
         RationalFunction.Variable = var
         _Mode = mode
     End Sub
@@ -127,8 +128,6 @@ Public Class RationalFunction
         Else
             Variable = var
             _Mode = mode
-            NumeratorFunction = New [Function](tmp(0), Variable, mode)
-            DenominatorFunction = New [Function](tmp(1), Variable, mode)
             brokenrational = New RationalFunction(tmp(0), tmp(1), Variable, mode)
             Return True
         End If
@@ -145,8 +144,6 @@ Public Class RationalFunction
         If tmp IsNot Nothing AndAlso tmp.Count = 2 Then
             Variable = var
             _Mode = mode
-            NumeratorFunction = New [Function](tmp(0), Variable, mode)
-            DenominatorFunction = New [Function](tmp(1), Variable, mode)
             Return New RationalFunction(tmp(0), tmp(1), Variable, mode)
         Else : Return Nothing
         End If
@@ -160,13 +157,12 @@ Public Class RationalFunction
     ''' <returns>Returns a Digit whith a vertical FunctionMap f(9digit)=infinty</returns>
     ''' <remarks>iterations and accuracy are for both instances (Numerator and Function)</remarks>
     Public Overloads Function VerticalAsymptote(ByVal guess As Double, ByVal iterations As Integer, ByVal accurancy As Integer) As VerticalAsymptote
-        ' The zero is searched in the shared denominator, which belongs to the last function
-        ' built, not necessarily to this instance.
-        Dim denominatorDigit As Double = RationalFunction.DenominatorFunction.Zero(guess, iterations)
-        ' The numerator is evaluated at the zero of the denominator. If that value rounds to zero,
-        ' no asymptote is reported and Nothing is returned. Math.Round requires accurancy between 0
-        ' and 15.
-        If System.Math.Round(RationalFunction.NumeratorFunction.FunctionValue(denominatorDigit), accurancy) <> 0 Then
+        Dim denominatorDigit As Double = Me.DenominatorFunction.Zero(guess, iterations)
+        ' An asymptote needs the denominator to round to zero there and the numerator not to.
+        ' Otherwise, as when Newton's method finds no zero, Nothing is returned. Math.Round
+        ' requires accurancy between 0 and 15.
+        If System.Math.Round(Me.DenominatorFunction.FunctionValue(denominatorDigit), accurancy) = 0 AndAlso _
+            System.Math.Round(Me.NumeratorFunction.FunctionValue(denominatorDigit), accurancy) <> 0 Then
             denominatorDigit = System.Math.Round(denominatorDigit, accurancy)
 
             Dim left As ApproximationBehavior

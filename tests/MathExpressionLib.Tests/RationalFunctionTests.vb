@@ -1,7 +1,3 @@
-''' <summary>
-''' RationalFunction keeps its numerator and denominator in Shared properties, so every test that
-''' builds one stays in this class, which xunit runs on one thread.
-''' </summary>
 Public Class RationalFunctionTests
     <Fact>
     Public Sub ReadsAFractionFromText()
@@ -22,13 +18,20 @@ Public Class RationalFunctionTests
 
     <Fact>
     Public Sub VerticalAsymptoteNearAGuess()
+        Dim first As New RationalFunction("x", "x-1", "x", Mode.Radian)
         Dim asymptote = RationalFunction.Parse("(x+1)/(x-2)", "x", Mode.Radian).VerticalAsymptote(1, 20, 3)
         Assert.Equal(2, asymptote.Digit)
         Assert.Equal(ApproximationBehavior.TowardsMinusInfinty, asymptote.ApproximationBehaviorFromLeft)
         Assert.Equal(ApproximationBehavior.TowardsPlusInfinty, asymptote.ApproximationBehaviorFromRight)
         Assert.Equal("VerticalAsymptote at x=2" & Environment.NewLine & "x->2 ; x<2 ; f(x)->TowardsMinusInfinty" & _
                      Environment.NewLine & "x->2 ; x>2 ; f(x)->TowardsPlusInfinty", asymptote.ToString)
-        Assert.Equal(1, New RationalFunction("x", "x-1", "x", Mode.Radian).VerticalAsymptote(0, 20, 3).Digit)
+        Assert.Equal(1, first.VerticalAsymptote(0, 20, 3).Digit)
+    End Sub
+
+    <Fact>
+    Public Sub NoZeroOfTheDenominatorIsNoAsymptote()
+        Assert.Null(RationalFunction.Parse("1/(x^2+1)", "x", Mode.Radian).VerticalAsymptote(1, 20, 3))
+        Assert.Null(New RationalFunction().VerticalAsymptote(0, 20, 3))
     End Sub
 
     <Fact>
