@@ -62,7 +62,7 @@ Public NotInheritable Class Parser
     ''' </summary>
     ''' <param name="tokens">Tokenliste, in der negative Zahlen korrigiert werden sollen</param>
     ''' <returns>Token-Liste</returns>
-    Private Function CorrectNegotiation(ByVal tokens As List(Of Token)) As List(Of Token)
+    Private Function CorrectNegation(ByVal tokens As List(Of Token)) As List(Of Token)
         ' A leading minus is folded into the first number: "-3+2" becomes -3, +, 2. Before a
         ' bracket or function it is read as 0 minus: "-(2+3)" becomes 0, -, (2+3).
         If tokens(0).Content = "-" AndAlso tokens(1).Type = TokenType.Number Then
@@ -119,7 +119,7 @@ Public NotInheritable Class Parser
     Private Function SolveExponentialProblem(ByVal list As List(Of Token)) As List(Of Token)
         ' Rejoins E notation such as 2, E, -, 3 into "2E-3", which parses as 0.002.
         ' Double.ToString writes small substituted values this way, for example 1E-05. The sign
-        ' after E survives CorrectNegotiation because E is not an operator.
+        ' after E survives CorrectNegation because E is not an operator.
         Do Until list.Any(Function(item) item.Content = "E") = False
             For i As Integer = 1 To list.Count - 2
                 If list(i).Content = "E" AndAlso list(i - 1).Type = TokenType.Number AndAlso _
@@ -157,7 +157,7 @@ Public NotInheritable Class Parser
         'Ausdruck aufteilen
         Dim temp As List(Of Token) = NewSplit(Expression, ValidTokens)
         'Zahlen korrigieren, die das Programm als Funktin auffasst
-        temp = CorrectNegotiation(temp)
+        temp = CorrectNegation(temp)
         temp = SolveExponentialProblem(temp)
         ' A lone number needs no conversion.
         If temp.Count = 1 Then
