@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class [Function]
     Private Property Variable As String
-    Private pr As New Parser(Mode.Radian)
+    Private parser As New Parser(Mode.Radian)
     ''' <summary>
     ''' Step width for the second and third derivatives and for the sign probes on either side of a
     ''' candidate point.
@@ -13,7 +13,7 @@ Public Class [Function]
     Public Property FunctionTerm As String
     Public Sub New(ByVal term As String, ByVal var As String, ByVal mode As Mode)
         FunctionTerm = term.Trim()
-        pr.TrigonometricMode = mode
+        parser.TrigonometricMode = mode
         Variable = var
 
     End Sub
@@ -21,7 +21,7 @@ Public Class [Function]
         ' Every occurrence of the variable text is replaced by the number's text, fenced with the
         ' parser's empty character "|" so "2x" stays 2 times x, and the whole term is parsed
         ' again, so each sample costs one full parse.
-        Return pr.Evaluate(Me.FunctionTerm.Replace(Variable, "|" & x.ToString & "|"))
+        Return parser.Evaluate(Me.FunctionTerm.Replace(Variable, "|" & x.ToString & "|"))
     End Function
     Public Function FirstDerivationValue(ByVal x As Double) As Double
         Dim deltax As Double = 10 ^ -7
@@ -85,21 +85,20 @@ Public Class [Function]
     ''' <param name="accurancy">Genauigkeit, Wert größer als 0</param>
     ''' <returns>Wendepunkt wenn vorhanden. Sonst Nothing</returns>
     Public Function PointOfInflection(ByVal guess As Double, ByVal iterations As Integer, ByVal accurancy As Integer) As InflectionPoint
-        Dim rightdist, leftdist As Double
+        Dim leftdist, rightdist As Double
         For i As Integer = 0 To iterations - 1
             ' Newton's method on f'' to find where the curvature vanishes.
             guess -= Me.SecondDerivationValue(guess) / Me.ThirdDerivationValue(guess)
         Next
-        ' rightdist holds f'' just left of guess and leftdist just right of it. Values that round
-        ' to zero match neither branch.
-        rightdist = Math.Round(Me.SecondDerivationValue(guess - 0.0001), accurancy)
-        leftdist = Math.Round(Me.SecondDerivationValue(guess + 0.0001), accurancy)
-        If rightdist < 0 AndAlso leftdist > 0 Then
+        ' f'' just left and just right of guess. Values that round to zero match neither branch.
+        leftdist = Math.Round(Me.SecondDerivationValue(guess - 0.0001), accurancy)
+        rightdist = Math.Round(Me.SecondDerivationValue(guess + 0.0001), accurancy)
+        If leftdist < 0 AndAlso rightdist > 0 Then
             Dim temp As New InflectionPoint
             temp.Point = New FunctionPoint(Math.Round(guess, accurancy), Math.Round(Me.FunctionValue(guess), accurancy))
             temp.CurveChange = CurveChange.RightToLeft
             Return temp
-        ElseIf rightdist > 0 AndAlso leftdist < 0 Then
+        ElseIf leftdist > 0 AndAlso rightdist < 0 Then
             Dim temp As New InflectionPoint
             temp.Point = New FunctionPoint(Math.Round(guess, accurancy), Math.Round(Me.FunctionValue(guess), accurancy))
             temp.CurveChange = CurveChange.LeftToRight
@@ -123,10 +122,10 @@ Public Class [Function]
     End Function
     Public Function Tangent(ByVal x As Double) As [Function]
         ' y-intercept b = f(x) - x*f'(x). For x^2 at x = 3: 9 - 3*6 = -9, giving the term 6*x-9.
-        Dim Nullpunkt = Me.FunctionValue(x) - x * Me.FirstDerivationValue(x)
+        Dim intercept = Me.FunctionValue(x) - x * Me.FirstDerivationValue(x)
 
         ' A negative intercept would otherwise be written as "+-".
-        Return New [Function](String.Concat(New String() {Me.FirstDerivationValue(x).ToString, "*", Me.Variable, "+", Nullpunkt.ToString}).Replace("+-", "-"), Me.Variable, pr.TrigonometricMode)
+        Return New [Function](String.Concat(New String() {Me.FirstDerivationValue(x).ToString, "*", Me.Variable, "+", intercept.ToString}).Replace("+-", "-"), Me.Variable, parser.TrigonometricMode)
     End Function
     Public Function IntersectsWith(ByVal function2 As [Function], ByVal guess As Double, ByVal iterations As Integer) As Double
         For i As Integer = 0 To iterations - 1
