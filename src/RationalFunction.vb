@@ -91,7 +91,6 @@ Public Class RationalFunction
         ' Tracks bracket depth. A slash splits the term only at depth zero, so "(a/b)/(c/d)" gives
         ' "(a/b)" and "(c/d)".
         Dim BracketCount As Integer = 0
-        Dim BracketClosingCount As Integer = 0
         For i = 0 To term.Length - 1
             Select Case term(i)
                 Case "("
@@ -105,8 +104,6 @@ Public Class RationalFunction
                         arr(0) = term.Substring(0, i)
                         arr(1) = term.Substring(i + 1)
                         Return arr
-                    Else
-                        BracketClosingCount += 1
                     End If
             End Select
         Next
